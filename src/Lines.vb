@@ -12,6 +12,14 @@ Public Class Lines
     Private _Pnts() As Point
     Private _Fill As Boolean
 
+    Public Sub New(ByVal Pen As Pen, ByVal FillingBrush As Brush, ByVal Points() As Point, ByVal Fill As Boolean, ByVal Width As Integer, ByVal Height As Integer, Optional ByVal X As Integer = 0, Optional ByVal Y As Integer = 0)
+        MyBase.New(Width, Height, X, Y)
+        _Pen = Pen
+        _Brush = FillingBrush
+        _Pnts = Points
+        _Fill = Fill
+    End Sub
+
     Public Property FillingBrush() As Brush
         Get
             If _Disposed Then Throw New ObjectDisposedException("MagicGraphics.Rectangle")
