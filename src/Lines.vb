@@ -57,6 +57,7 @@ Public Class Lines
             Gr.FillPath(Me.FillingBrush, GP)
             GP.CloseAllFigures()
             Gr.DrawPath(Me.Pen, GP)
+            GP.Dispose()
         Else
             ' Without filling, the points stay an open polyline with no closing segment.
             Gr.DrawLines(Me.Pen, Me._Pnts)

@@ -70,6 +70,7 @@ Public Class ShapeContainer
             Me.Graphics.Transform = M
             MagicG.Render()
             Me.Graphics.ResetTransform()
+            M.Dispose()
         Next
         ' Either flag is enough to copy the bitmap to the target.
         If Flush = True Or Me.AutoFlush = True Then Me._RGraphics.DrawImage(Me.BMP, 0, 0, Me.BMP.Width, Me.BMP.Height)
