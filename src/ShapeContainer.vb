@@ -85,7 +85,7 @@ Public Class ShapeContainer
         ' The container must be set before rendering, because each shape's Render draws through
         ' Container.Graphics.
         Shp.SetContainer(Me)
-        Me.Render()
+        Me.Render(False)
     End Sub
 
     Public Sub Flush()
@@ -101,7 +101,7 @@ Public Class ShapeContainer
             ' Dispose(False) keeps the shape from calling back into RemoveShape.
             Shp.Dispose(False)
             Me.ShapesL.Remove(Shp)
-            Me.Render()
+            Me.Render(False)
         Else
             Throw New Exception("The given shape wasn't found in this container.")
         End If
@@ -111,7 +111,7 @@ Public Class ShapeContainer
         Dim Shp As Shape = Me.ShapesL(Index)
         Shp.Dispose(False)
         ShapesL.RemoveAt(Index)
-        Me.Render()
+        Me.Render(False)
     End Sub
 
     Public Sub Clear()
@@ -119,7 +119,7 @@ Public Class ShapeContainer
             Shp.Dispose(False)
         Next
         Me.ShapesL.Clear()
-        Me.Render()
+        Me.Render(False)
     End Sub
 
 #End Region

@@ -105,6 +105,11 @@ Public Class ShapeContainerTests
         AssertColor(Color.White, 10, 10)
         _Container.Render(True)
         AssertColor(Color.Blue, 10, 10)
+        ' Adding and removing leave the target alone too.
+        _Container.AddShape(New Rectangle(Pens.Red, Brushes.Red, 20, 20, 70, 70))
+        AssertColor(Color.White, 75, 75)
+        _Container.RemoveShape(Box)
+        AssertColor(Color.Blue, 10, 10)
     End Sub
 
     <Fact>
