@@ -15,8 +15,8 @@ Public Class ShapeContainerTests
         Assert.Equal(Expected.ToArgb, Bmp.GetPixel(X, Y).ToArgb)
     End Sub
 
-    Private Function Points(ByVal Offset As Integer) As Point()
-        Return {New Point(Offset + 5, Offset + 5), New Point(Offset + 5, Offset + 40), New Point(Offset + 40, Offset + 40)}
+    Private Function Points() As Point()
+        Return {New Point(5, 5), New Point(5, 40), New Point(40, 40)}
     End Function
 
 #Region "Jobs"
@@ -55,8 +55,8 @@ Public Class ShapeContainerTests
     <Fact>
     Public Sub DrawsOpenAndFilledLines()
         Dim Thick As New Pen(Color.Black, 3)
-        _Container.AddShape(New Lines(Thick, Nothing, Points(0), False, 45, 45))
-        _Container.AddShape(New Lines(Thick, Brushes.Red, Points(0), True, 45, 45, 50, 50))
+        _Container.AddShape(New Lines(Thick, Nothing, Points(), False, 45, 45))
+        _Container.AddShape(New Lines(Thick, Brushes.Red, Points(), True, 45, 45, 50, 50))
         ' Open: the segments are drawn, with no closing segment and no filling.
         AssertColor(Color.Black, 5, 20)
         AssertColor(Color.White, 22, 22)
@@ -137,7 +137,7 @@ Public Class ShapeContainerTests
     Public Sub FindsAndDescribesShapes()
         _Container.AddShape(New Ellipse(Pens.Blue, Brushes.Blue, 5, 6, 7, 8))
         _Container.AddShape(New Rectangle(Pens.Blue, Brushes.Blue, 30, 40, 10, 20))
-        _Container.AddShape(New Lines(Pens.Blue, Nothing, Points(0), False, 1, 2, 3, 4))
+        _Container.AddShape(New Lines(Pens.Blue, Nothing, Points(), False, 1, 2, 3, 4))
         Assert.Equal("MagicGraphics.Ellipse X = 7 , Y = 8 , Width = 5 , Height = 6.", _Container(0).ToString)
         Assert.Equal("MagicGraphics.Rectangle X = 10 , Y = 20 , Width = 30 , Height = 40.", _Container(1).ToString)
         Assert.Equal("MagicGraphics.Lines X = 3 , Y = 4 , Width = 1 , Height = 2.", _Container(2).ToString)
@@ -158,7 +158,7 @@ Public Class ShapeContainerTests
     Public Sub RestyledShapesShowOnTheNextRender()
         Dim Round As New Ellipse(Pens.Blue, Brushes.Blue, 40, 40)
         Dim Box As New Rectangle(Pens.Blue, Brushes.Blue, 40, 40, 50, 0)
-        Dim Path As New Lines(New Pen(Color.Blue, 3), Nothing, Points(0), False, 45, 45, 0, 50)
+        Dim Path As New Lines(New Pen(Color.Blue, 3), Nothing, Points(), False, 45, 45, 0, 50)
         _Container.AddShape(Round)
         _Container.AddShape(Box)
         _Container.AddShape(Path)
@@ -184,7 +184,7 @@ Public Class ShapeContainerTests
 
     <Fact>
     Public Sub DisposedShapesThrowAndDoNothing()
-        Dim Shapes As Shape() = {New Ellipse(Pens.Blue, Brushes.Blue, 10, 10, 5, 5), New Rectangle(Pens.Blue, Brushes.Blue, 10, 10, 5, 5), New Lines(Pens.Blue, Nothing, Points(0), False, 10, 10, 5, 5)}
+        Dim Shapes As Shape() = {New Ellipse(Pens.Blue, Brushes.Blue, 10, 10, 5, 5), New Rectangle(Pens.Blue, Brushes.Blue, 10, 10, 5, 5), New Lines(Pens.Blue, Nothing, Points(), False, 10, 10, 5, 5)}
         For Each S As Shape In Shapes
             _Container.AddShape(S)
             S.Dispose()
