@@ -9,14 +9,14 @@ Public Class Lines
     Inherits MagicGraphics.Shape
     Private _Pen As Pen
     Private _Brush As Brush
-    Private _Pnts() As Point
+    Private _Points() As Point
     Private _Fill As Boolean
 
     Public Sub New(ByVal Pen As Pen, ByVal FillingBrush As Brush, ByVal Points() As Point, ByVal Fill As Boolean, ByVal Width As Integer, ByVal Height As Integer, Optional ByVal X As Integer = 0, Optional ByVal Y As Integer = 0)
         MyBase.New(Width, Height, X, Y)
         _Pen = Pen
         _Brush = FillingBrush
-        _Pnts = Points
+        _Points = Points
         _Fill = Fill
     End Sub
 
@@ -53,14 +53,14 @@ Public Class Lines
         ' first point.
         If _Fill Then
             Dim GP As New Drawing2D.GraphicsPath
-            GP.AddLines(Me._Pnts)
+            GP.AddLines(Me._Points)
             Gr.FillPath(Me.FillingBrush, GP)
             GP.CloseAllFigures()
             Gr.DrawPath(Me.Pen, GP)
             GP.Dispose()
         Else
             ' Without filling, the points stay an open polyline with no closing segment.
-            Gr.DrawLines(Me.Pen, Me._Pnts)
+            Gr.DrawLines(Me.Pen, Me._Points)
         End If
 
         Me.Container.Graphics.DrawImage(bmp, 0, 0)

@@ -8,9 +8,9 @@ Imports System.Drawing.Drawing2D
 Public Class ShapeContainer
     Public ShapesL As New List(Of Shape)
     Private _Graphics As Graphics
-    Private _RGraphics As Graphics
-    Private _Flush As Boolean = True
-    Private _BKGCLR As Color
+    Private _TargetGraphics As Graphics
+    Private _AutoFlush As Boolean = True
+    Private _BackgroundColor As Color
     Public BMP As Bitmap
 
 #Region "Container"
@@ -23,8 +23,8 @@ Public Class ShapeContainer
             BMP = vBMP
         End If
         Me._Graphics = Drawing.Graphics.FromImage(BMP)
-        Me._RGraphics = Graphics
-        Me._BKGCLR = BackgroundColor
+        Me._TargetGraphics = Graphics
+        Me._BackgroundColor = BackgroundColor
     End Sub
 
     Default Public ReadOnly Property Shape(ByVal Index As Integer) As Shape
@@ -38,10 +38,10 @@ Public Class ShapeContainer
 
     Public Property AutoFlush() As Boolean
         Get
-            Return Me._Flush
+            Return Me._AutoFlush
         End Get
         Set(ByVal value As Boolean)
-            Me._Flush = value
+            Me._AutoFlush = value
         End Set
     End Property
 
@@ -56,24 +56,24 @@ Public Class ShapeContainer
     End Property
 
     Public Sub Render(Optional ByVal Flush As Boolean = True)
-        Me._Graphics.Clear(Me._BKGCLR)
+        Me._Graphics.Clear(Me._BackgroundColor)
         Me._Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         Dim M As Matrix
-        For Each MagicG As Shape In Me.ShapesL
+        For Each Shp As Shape In Me.ShapesL
             ' With the default prepend order, points are scaled first, then rotated about the
             ' shape's Center, then translated to its Location. The transform is reset after each
             ' shape so the next one starts clean.
             M = New Matrix()
-            M.Translate(MagicG.Location.X, MagicG.Location.Y)
-            M.RotateAt(MagicG.Rotation, MagicG.Center)
-            M.Scale(MagicG.ScaleX, MagicG.ScaleY)
+            M.Translate(Shp.Location.X, Shp.Location.Y)
+            M.RotateAt(Shp.Rotation, Shp.Center)
+            M.Scale(Shp.ScaleX, Shp.ScaleY)
             Me.Graphics.Transform = M
-            MagicG.Render()
+            Shp.Render()
             Me.Graphics.ResetTransform()
             M.Dispose()
         Next
         ' Either flag is enough to copy the bitmap to the target.
-        If Flush = True Or Me.AutoFlush = True Then Me._RGraphics.DrawImage(Me.BMP, 0, 0, Me.BMP.Width, Me.BMP.Height)
+        If Flush = True Or Me.AutoFlush = True Then Me._TargetGraphics.DrawImage(Me.BMP, 0, 0, Me.BMP.Width, Me.BMP.Height)
     End Sub
 
 #End Region
@@ -89,7 +89,7 @@ Public Class ShapeContainer
     End Sub
 
     Public Sub Flush()
-        Me._RGraphics.DrawImage(Me.BMP, 0, 0, Me.BMP.Width, Me.BMP.Height)
+        Me._TargetGraphics.DrawImage(Me.BMP, 0, 0, Me.BMP.Width, Me.BMP.Height)
     End Sub
 
 #End Region
