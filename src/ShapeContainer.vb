@@ -108,8 +108,7 @@ Public Class ShapeContainer
     End Sub
 
     Public Sub RemoveShape(ByVal Index As Integer)
-        Dim Shp As Shape = Me.ShapesL(Index)
-        Shp.Dispose(False)
+        Me.ShapesL(Index).Dispose(False)
         ShapesL.RemoveAt(Index)
         Me.Render(False)
     End Sub
